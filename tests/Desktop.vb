@@ -58,12 +58,18 @@ Public MustInherit Class Desktop
         End Using
     End Sub
 
-    ''' <summary>Creates and shows Form1, answering what its start shows with the given answers.</summary>
-    Protected Function Start(ParamArray answers As String()) As Dialogs
-        Dim shown As New Dialogs(answers)
+    ''' <summary>Runs the action, answering the dialogs it shows in order; returns their captions.</summary>
+    Protected Shared Function Answering(action As Action, ParamArray answers As String()) As List(Of String)
+        Using dialogs As New Dialogs(answers)
+            action()
+            Return dialogs.Shown
+        End Using
+    End Function
+
+    ''' <summary>Creates and shows Form1 as the program does, answering what its start shows.</summary>
+    Protected Function Start(ParamArray answers As String()) As List(Of String)
         Form = New Form1()
-        Form.Show()
-        Return shown
+        Return Answering(AddressOf Form.Show, answers)
     End Function
 
     Protected Function Control(Of T As Control)(name As String) As T

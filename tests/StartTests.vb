@@ -11,23 +11,20 @@ Public Class StartTests
         cards(0, 3) = 7777777.0
         WriteCardBook(CardBook, cards)
 
-        Using shown = Start()
-            Assert.Equal({"5210123412341234", "0", "1234", "0", "0", "0", "0", "0", "0", "0"}, Numbers("楽天カード(MasterCard)"))
-            Assert.Equal("7777777", Numbers("横浜銀行")(0))
-            Assert.Empty(shown.Shown)
-        End Using
+        Assert.Empty(Start())
+        Assert.Equal({"5210123412341234", "0", "1234", "0", "0", "0", "0", "0", "0", "0"}, Numbers("楽天カード(MasterCard)"))
+        Assert.Equal("7777777", Numbers("横浜銀行")(0))
     End Sub
 
     <Fact>
     Public Sub TheVersionMenuShowsTheProgramsNameAndVersion()
         WriteCardBook(CardBook, New Object(9, 4) {})
-        Using Start()
-            MenuItem("ヘルプToolStripMenuItem", "バージョンToolStripMenuItem").PerformClick()
-            Dim shown = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "ver")
-            Assert.True(shown.Visible)
-            Assert.Equal("OFX Converter", shown.Controls("Label1").Text)
-            Assert.Equal("Version 1.0.0.0", shown.Controls("Label2").Text)
-        End Using
+        Start()
+        MenuItem("ヘルプToolStripMenuItem", "バージョンToolStripMenuItem").PerformClick()
+        Dim shown = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "ver")
+        Assert.True(shown.Visible)
+        Assert.Equal("OFX Converter", shown.Controls("Label1").Text)
+        Assert.Equal("Version 1.0.0.0", shown.Controls("Label2").Text)
     End Sub
 
 End Class
