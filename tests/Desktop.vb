@@ -33,22 +33,19 @@ Public MustInherit Class Desktop
     End Sub
 
     ''' <summary>
-    ''' Writes a card-number workbook: the marks in B4 and B5, and numbers(row, issuer) in row 6 + row,
-    ''' column C + issuer (ComboBox1's order); a cell left Nothing stays blank.
+    ''' Writes a copy of the template that ships beside the program, filled with numbers(row, issuer)
+    ''' in row 6 + row, column C + issuer (ComboBox1's order); a cell left Nothing stays blank.
     ''' </summary>
     Protected Shared Sub WriteCardBook(fileName As String, numbers As Object(,))
-        Dim book As New HSSFWorkbook()
-        Dim sheet = book.CreateSheet()
-        sheet.CreateRow(3).CreateCell(1).SetCellValue("No.")
-        sheet.CreateRow(4).CreateCell(1).SetCellValue("例：")
+        Dim template = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "カード番号管理表.xls")
+        Dim book As New HSSFWorkbook(New MemoryStream(File.ReadAllBytes(template)))
         For row = 0 To 9
-            Dim line = sheet.CreateRow(5 + row)
             For issuer = 0 To 4
-                Dim number = numbers(row, issuer)
-                If TypeOf number Is String Then
-                    line.CreateCell(2 + issuer).SetCellValue(CStr(number))
-                ElseIf number IsNot Nothing Then
-                    line.CreateCell(2 + issuer).SetCellValue(CDbl(number))
+                Dim cell = book.GetSheetAt(0).GetRow(5 + row).CreateCell(2 + issuer)
+                If TypeOf numbers(row, issuer) Is String Then
+                    cell.SetCellValue(CStr(numbers(row, issuer)))
+                ElseIf numbers(row, issuer) IsNot Nothing Then
+                    cell.SetCellValue(CDbl(numbers(row, issuer)))
                 End If
             Next
         Next
