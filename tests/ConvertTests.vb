@@ -6,7 +6,8 @@ Public Class ConvertTests
 
     ''' <summary>
     ''' Writes the statement lines as a Shift_JIS CSV, picks the issuer, presses Button1 and answers
-    ''' the file dialog, then the given answers, then the completion message. Returns the OFX written beside the statement.
+    ''' the file dialog, then the given answers, then the completion message. Returns the OFX
+    ''' written beside the statement.
     ''' </summary>
     Private Function Convert(issuer As String, ParamArray lines As String()) As String
         Return ConvertWith(issuer, {}, lines)

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports NPOI.HSSF.UserModel
 Imports WindowsApplication1
 
