@@ -174,12 +174,13 @@ Namespace Microsoft.Office.Interop.Excel
             Set(value As Object)
                 If TypeOf value Is String Then value = Typed(value)
                 Dim line = owner.Sheet.GetRow(Row - 1)
+                Dim cell = line?.GetCell(column - 1)
                 If value Is Nothing Then
-                    If line?.GetCell(column - 1) IsNot Nothing Then line.RemoveCell(line.GetCell(column - 1))
+                    If cell IsNot Nothing Then line.RemoveCell(cell)
                     Return
                 End If
                 If line Is Nothing Then line = owner.Sheet.CreateRow(Row - 1)
-                Dim cell = If(line.GetCell(column - 1), line.CreateCell(column - 1))
+                If cell Is Nothing Then cell = line.CreateCell(column - 1)
                 If TypeOf value Is Date Then
                     cell.SetCellValue(CDate(value))
                     cell.CellStyle = owner.Book.DateStyle
