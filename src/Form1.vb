@@ -97,6 +97,7 @@ Public Class Form1
         ' These strings must match the items added in Form1_Load and the cases in
         ' ComboBox1_SelectedIndexChanged exactly. With no selection no case runs and no rows are
         ' read.
+        ReDim strDate(0), IntCost(0), strName(0), strMemo(0)
         Select Case ComboBox1.SelectedItem
 
             '三井住友VISA
@@ -159,22 +160,24 @@ Public Class Form1
                     Dim dtmToday As DateTime = Today()
                     YyNum = Year(dtmToday)
                     ' The first two characters minus 12 give the proposed year digits: "24"
-                    ' becomes "12", and the message offers "2012".
+                    ' becomes "12", and the message offers "2012". A year up to the current
+                    ' Reiwa year is Reiwa, plus 18: "06" becomes "24".
                     Dim YyNumm As String = temp2 - 12
+                    If temp2 <= Year(dtmToday) - 2018 Then YyNumm = temp2 + 18
 
                     ' Declared without an initializer inside the loop, so longdate and IntChange
                     ' keep their values from one row to the next. The single Yes/No answer is
                     ' therefore applied to every later row, while long4 and strChangedName are
                     ' reset on each pass.
                     Dim longdate As Long
-                    Dim longMoney As Long
+                    Dim longMoney As Object
 
                     Dim IntChange As Integer
                     Dim strChangedName As String = ""
 
                     ' Prompts at most once per conversion, and only when the first two characters
-                    ' compare greater than the current-year string in YyNum.
-                    If temp2 > YyNum And IntChange = 0 Then
+                    ' compare greater than the current-year string in YyNum, or are a Reiwa year.
+                    If (temp2 > YyNum Or temp2 <= Year(dtmToday) - 2018) And IntChange = 0 Then
                         '2012年のデータが「12」のように和暦になっている
                         '2つ目以降の和暦メッセージを出さない対処
                         longdate = MsgBox("日付が和暦になっているために年が「 " & temp2 & "年 」になっていました。" & vbLf & _
@@ -207,8 +210,7 @@ Public Class Form1
                     '支払い　最終請求額 カラム
                     longMoney = sheet.Cells(j, 8).value
 
-                    ' For a Long, "Not = Nothing" means non-zero, so blank or zero amounts skip
-                    ' the cleanup.
+                    ' Blank or zero amounts skip the cleanup; text such as 1,500円 goes through it.
                     If Not longMoney = Nothing Then
                         temp = sheet.Cells(j, 8).value
                         ' Strips a trailing 円, a leading character read as "?" (code 63),
@@ -282,13 +284,14 @@ Public Class Form1
                     Dim dtmToday As DateTime = Today()
                     YyNum = Year(dtmToday)
                     Dim YyNumm As String = temp2 - 12
+                    If temp2 <= Year(dtmToday) - 2018 Then YyNumm = temp2 + 18
 
                     Dim longdate As Long
 
                     Dim IntChange As Integer
                     Dim strChangedName As String = 0
 
-                    If temp2 > YyNum And IntChange = 0 Then
+                    If (temp2 > YyNum Or temp2 <= Year(dtmToday) - 2018) And IntChange = 0 Then
                         '2012年のデータが「12」のように和暦になっている
                         '2つ目以降の和暦メッセージを出さない対処
                         longdate = MsgBox("日付が和暦になっているために年が「 " & temp2 & "年 」になっていました。" & vbLf & _
@@ -313,7 +316,7 @@ Public Class Form1
                     End Select
 
                     '支払い　値引き額 カラム
-                    If sheet.Cells(j, 3).value <> "" Then
+                    If CStr(sheet.Cells(j, 3).value) <> "" Then
 
                         temp = sheet.Cells(j, 3).value
                         If Strings.Right(temp, 1) = "円" Then temp = Strings.Left(temp, Len(temp) - 1)
@@ -328,7 +331,7 @@ Public Class Form1
                     End If
 
                     '支払い　最終請求額 カラム
-                    If sheet.Cells(j, 2).value <> "" Then
+                    If CStr(sheet.Cells(j, 2).value) <> "" Then
 
                         temp = sheet.Cells(j, 2).value
                         If Strings.Right(temp, 1) = "円" Then temp = Strings.Left(temp, Len(temp) - 1)
@@ -374,17 +377,20 @@ Public Class Form1
                     Dim dtmToday As DateTime = Today()
                     YyNum = Year(dtmToday)
                     Dim YyNumm As String = temp2 - 12
+                    If temp2 <= Year(dtmToday) - 2018 Then YyNumm = temp2 + 18
                     Dim longdate As Long
                     Dim IntChange As Integer
                     Dim strChangedName As String = 0
 
-                    If temp2 > YyNum And IntChange = 0 Then
+                    If (temp2 > YyNum Or temp2 <= Year(dtmToday) - 2018) And IntChange = 0 Then
                         '2012年のデータが「12」のように和暦になっている
                         '2つ目以降の和暦メッセージを出さない対処
                         longdate = MsgBox("日付が和暦になっているために年が「 " & temp2 & "年 」になっていました。" & vbLf & _
                                           "西暦「 20" & YyNumm & "年 」に変換します。よろしいですか？ y:変換 n:そのままの年で転記" & vbLf, _
                                           vbQuestion + vbYesNo, "和暦を西暦に変更します。")
                         IntChange = IntChange + 1
+                    Else
+                        strDate(intCount) = CDate(temp)
                     End If
 
                     Select Case longdate
@@ -400,7 +406,7 @@ Public Class Form1
                             strDate(intCount) = CDate(temp)
                     End Select
 
-                    If sheet.Cells(i, 3).value <> "" Then
+                    If CStr(sheet.Cells(i, 3).value) <> "" Then
                         temp = sheet.Cells(i, 3).value
                         If Strings.Right(temp, 1) = "円" Then temp = Strings.Left(temp, Len(temp) - 1)
                         If Asc(Strings.Left(temp, 1)) = 63 Then temp = Strings.Right(temp, Len(temp) - 1)
@@ -409,7 +415,7 @@ Public Class Form1
                         sheet.Cells(i, 3).Value = tmpCost
                     End If
 
-                    If sheet.Cells(i, 2).value <> "" Then
+                    If CStr(sheet.Cells(i, 2).value) <> "" Then
                         temp = sheet.Cells(i, 2).value
                         If Strings.Right(temp, 1) = "円" Then temp = Strings.Left(temp, Len(temp) - 1)
                         If Asc(Strings.Left(temp, 1)) = 63 Then temp = Strings.Right(temp, Len(temp) - 1)
@@ -458,6 +464,11 @@ Public Class Form1
         Marshal.ReleaseComObject(app)
         app = Nothing
 
+        If UBound(strDate) = 0 Then
+            MsgBox("取り込める明細がありませんでした。" & vbLf & "カード・銀行の種類と指定したファイルを確認してください。", vbCritical, "明細がありません")
+            Return
+        End If
+
         Dim tmpNow As Date
         tmpNow = Now()
 
@@ -471,8 +482,7 @@ Public Class Form1
         ' The period is widened to whole months. "2012/03/15" gives "20120301000000[+9:JST]" here,
         ' and the end below is always day "31" whatever the month length.
         strStartDate = Strings.Left(tmpDate, 6) & "01000000[+9:JST]"
-        ' The last filled row is at UBound - 1 because of the trailing empty slot. With no rows
-        ' read, UBound is 0 and this index is -1, which raises an exception.
+        ' The last filled row is at UBound - 1 because of the trailing empty slot.
         tmpDate = Replace(strDate(UBound(strDate) - 1), "/", "")
         strEndDate = Strings.Left(tmpDate, 6) & "31000000[+9:JST]"
 
@@ -558,13 +568,13 @@ Public Class Form1
                         "</CCSTMTTRNRS>" & vbCrLf & _
                         "</CREDITCARDMSGSRSV1>" & vbCrLf & _
                         "</OFX>"
-        saveFileName = Replace(ReadFileName, ".csv", "_output.ofx")
-        saveFileName = Replace(saveFileName, ".xls", "_output.ofx")
-        saveFileName = Replace(saveFileName, ".xlsx", "_output.ofx")
+        saveFileName = Replace(ReadFileName, ".csv", "_output.ofx", , , CompareMethod.Text)
+        saveFileName = Replace(saveFileName, ".xls", "_output.ofx", , , CompareMethod.Text)
+        saveFileName = Replace(saveFileName, ".xlsx", "_output.ofx", , , CompareMethod.Text)
         ' The order of these lines matters. "a.xlsx" has already become "a_output.ofxx" at the
         ' ".xls" step, so the ".xlsx" replace never matches and this step trims the name to
         ' "a_output.ofx".
-        saveFileName = Replace(saveFileName, ".ofxx", ".ofx")
+        saveFileName = Replace(saveFileName, ".ofxx", ".ofx", , , CompareMethod.Text)
 
         ' ADODB constants: Type 2 is text, LineSeparator -1 is CRLF, WriteText option 1 appends a
         ' line separator, and SaveToFile 2 overwrites an existing file. Charset is set before any
