@@ -666,79 +666,78 @@ Public Class Form1
         Dim i As Integer
 
         '三井住友VISA
-        Dim IntColumn As Integer = 6
-        Dim IntLine As Integer = 3
+        Dim IntRow As Integer = 6
+        Dim IntColumn As Integer = 3
 
         For i = 0 To 9
             Try
-                ' Cells takes the row first, so IntColumn walks rows 6 to 15 and IntLine picks the
-                ' column: 3 to 7, in the order IntNumMitsuiVisa, IntNumRakutenMaster,
-                ' intNumUFJBank, IntNumYokohamaBank, IntNumYuchoBank.
-                IntNumMitsuiVisa(i) = sheet.Cells(IntColumn, IntLine).value
+                ' IntRow walks rows 6 to 15; IntColumn is 3 to 7, in the order IntNumMitsuiVisa,
+                ' IntNumRakutenMaster, intNumUFJBank, IntNumYokohamaBank, IntNumYuchoBank.
+                IntNumMitsuiVisa(i) = sheet.Cells(IntRow, IntColumn).value
             Catch ex As Exception
                 MsgBox(ex.Message)
                 ' A failing cell read stops the whole load, and the arrays not yet reached keep
                 ' their previous values.
                 Exit Function
             End Try
-            IntColumn = IntColumn + 1
+            IntRow = IntRow + 1
         Next
 
         '楽天カード
-        IntColumn = 6
-        IntLine = 4
+        IntRow = 6
+        IntColumn = 4
 
         For i = 0 To 9
             Try
-                IntNumRakutenMaster(i) = sheet.Cells(IntColumn, IntLine).value
+                IntNumRakutenMaster(i) = sheet.Cells(IntRow, IntColumn).value
             Catch ex As Exception
                 MsgBox(ex.Message)
                 Exit Function
             End Try
-            IntColumn = IntColumn + 1
+            IntRow = IntRow + 1
         Next
 
         '三菱東京ＵＦＪ銀行
-        IntColumn = 6
-        IntLine = 5
+        IntRow = 6
+        IntColumn = 5
 
         For i = 0 To 9
             Try
-                intNumUFJBank(i) = sheet.Cells(IntColumn, IntLine).value
+                intNumUFJBank(i) = sheet.Cells(IntRow, IntColumn).value
             Catch ex As Exception
                 MsgBox(ex.Message)
                 Exit Function
             End Try
-            IntColumn = IntColumn + 1
+            IntRow = IntRow + 1
         Next
 
         '横浜銀行
+        IntRow = 6
         IntColumn = 6
-        IntLine = 6
 
         For i = 0 To 9
             Try
-                IntNumYokohamaBank(i) = sheet.Cells(IntColumn, IntLine).value
+                IntNumYokohamaBank(i) = sheet.Cells(IntRow, IntColumn).value
             Catch ex As Exception
                 MsgBox(ex.Message)
                 Exit Function
             End Try
-            IntColumn = IntColumn + 1
+            IntRow = IntRow + 1
         Next
 
 
         '汎用取り込み形式(ゆうちょ銀行形式)
-        IntColumn = 6
-        IntLine = 7
+        IntRow = 6
+        IntColumn = 7
 
         For i = 0 To 9
             Try
-                IntNumYuchoBank(i) = sheet.Cells(IntColumn, IntLine).value
+                IntNumYuchoBank(i) = sheet.Cells(IntRow, IntColumn).value
             Catch ex As Exception
                 MsgBox(ex.Message)
                 Exit Function
             End Try
-            IntColumn = IntColumn + 1
+            IntRow = IntRow + 1
         Next
 
         Marshal.ReleaseComObject(sheet)
