@@ -189,10 +189,10 @@ Public Class Form1
                         strDate(intCount) = CDate(temp)
                     End If
 
-                    ' MsgBox returns 6 for Yes and 7 for No. Until a prompt has been answered,
-                    ' longdate is 0 and neither case runs, so the date set above stands.
+                    ' Until a prompt has been answered, longdate is 0 and neither case runs, so the
+                    ' date set above stands.
                     Select Case longdate
-                        Case 6
+                        Case MsgBoxResult.Yes
                             '和暦が来た場合、西暦に変換
                             '末尾に？が消えない場合の対応（苦肉の策）
                             If Asc(Strings.Right(temp, 1)) = 63 Then temp = Strings.Left(temp, Len(temp) - 1)
@@ -203,7 +203,7 @@ Public Class Form1
                             temp = Replace(temp, "-", "/")
                             strDate(intCount) = CDate(temp)
 
-                        Case 7
+                        Case MsgBoxResult.No
                             strDate(intCount) = CDate(temp)
                     End Select
 
@@ -303,7 +303,7 @@ Public Class Form1
                     End If
 
                     Select Case longdate
-                        Case 6
+                        Case MsgBoxResult.Yes
                             '和暦が来た場合、西暦に変換
                             '末尾に？が消えない場合の対応（苦肉の策）
                             If Asc(Strings.Right(temp, 1)) = 63 Then temp = Strings.Left(temp, Len(temp) - 1)
@@ -311,7 +311,7 @@ Public Class Form1
                             temp = Replace(temp, "-", "/")
                             strDate(intCount) = CDate(temp)
 
-                        Case 7
+                        Case MsgBoxResult.No
                             strDate(intCount) = CDate(temp)
                     End Select
 
@@ -394,7 +394,7 @@ Public Class Form1
                     End If
 
                     Select Case longdate
-                        Case 6
+                        Case MsgBoxResult.Yes
                             '和暦が来た場合、西暦に変換
                             '末尾に？が消えない場合の対応（苦肉の策）
                             If Asc(Strings.Right(temp, 1)) = 63 Then temp = Strings.Left(temp, Len(temp) - 1)
@@ -402,7 +402,7 @@ Public Class Form1
                             temp = Replace(temp, "-", "/")
                             strDate(intCount) = CDate(temp)
 
-                        Case 7
+                        Case MsgBoxResult.No
                             strDate(intCount) = CDate(temp)
                     End Select
 
