@@ -154,7 +154,6 @@ Public Class Form1
             Case "楽天カード(MasterCard)"
                 'CSV指定変数
                 For j = 2 To dblFinishRow
-                    Dim long4 As Long = 0
                     temp = sheet.Cells(j, 1).value
                     temp2 = Strings.Left(temp, 2)
                     Dim dtmToday As DateTime = Today()
@@ -167,13 +166,11 @@ Public Class Form1
 
                     ' Declared without an initializer inside the loop, so longdate and IntChange
                     ' keep their values from one row to the next. The single Yes/No answer is
-                    ' therefore applied to every later row, while long4 and strChangedName are
-                    ' reset on each pass.
+                    ' therefore applied to every later row.
                     Dim longdate As Long
                     Dim longMoney As Object
 
                     Dim IntChange As Integer
-                    Dim strChangedName As String = ""
 
                     ' Prompts at most once per conversion, and only when the first two characters
                     ' compare greater than the current-year string in YyNum, or are a Reiwa year.
@@ -289,7 +286,6 @@ Public Class Form1
                     Dim longdate As Long
 
                     Dim IntChange As Integer
-                    Dim strChangedName As String = 0
 
                     If (temp2 > YyNum Or temp2 <= Year(dtmToday) - 2018) And IntChange = 0 Then
                         '2012年のデータが「12」のように和暦になっている
@@ -380,7 +376,6 @@ Public Class Form1
                     If temp2 <= Year(dtmToday) - 2018 Then YyNumm = temp2 + 18
                     Dim longdate As Long
                     Dim IntChange As Integer
-                    Dim strChangedName As String = 0
 
                     If (temp2 > YyNum Or temp2 <= Year(dtmToday) - 2018) And IntChange = 0 Then
                         '2012年のデータが「12」のように和暦になっている
